@@ -38,7 +38,7 @@ Public Class ClsSound
         Try
             If strPath = "" Then
                 strPath = System.IO.Path.GetDirectoryName( _
-                     System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\\"
+                     System.Reflection.Assembly.GetExecutingAssembly().Location) & "\\"
 
             End If
             ' SND_FILENAME is passed without SND_ASYNC, so by the flag comments above the call

@@ -132,10 +132,10 @@ Public Class ClsUserConfig
 
     Public Sub New(ByVal world_I_Inhabit As PlayFieldManager)
         m_world_I_Inhabit = world_I_Inhabit
-        ' CodeBase is a file URI, and GetDirectoryName keeps its folder part. In VB "\\" is
-        ' two backslash characters, not an escape.
+        ' Location is the program file's path, and GetDirectoryName keeps its folder part. In VB
+        ' "\\" is two backslash characters, not an escape.
         Ppath = System.IO.Path.GetDirectoryName( _
-               System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\\"
+               System.Reflection.Assembly.GetExecutingAssembly().Location) & "\\"
     End Sub
 
 #End Region ' Constructor 

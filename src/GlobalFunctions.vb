@@ -125,8 +125,8 @@ Module GlobalFunctions
         Try
             ''GET A VALID PATH FOR FILES THAT ARE DIFFERENT PER PRODUCT HENCE INSTANCE_PATH
             If MyInstance_Path = "" Then
-                ' VB strings have no escape sequences, so this appends two backslash characters.
-                MyInstance_Path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\\"
+                ' The bitmap is opened natively, so the folder is joined with the system's own separator.
+                MyInstance_Path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & System.IO.Path.DirectorySeparatorChar
             End If
 
             ' Any load failure is swallowed and Nothing is returned. Because the field stays
@@ -225,7 +225,7 @@ Module GlobalFunctions
             If m_path = "" Then
                 ' An empty string means the path has not been worked out yet. Setting "" makes the
                 ' next Get recompute it.
-                m_path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+                m_path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
             End If
 
             Return m_path
@@ -284,7 +284,7 @@ Module GlobalFunctions
         Dim MyInstance_Path As String
 
         If MyInstance_Path = "" Then
-            MyInstance_Path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase) & "\\"
+            MyInstance_Path = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location) & System.IO.Path.DirectorySeparatorChar
         End If
 
         Try
