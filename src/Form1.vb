@@ -101,7 +101,8 @@ Public Class Form1
 
             If KeyCodeChecked = False Then
                 Application.Exit()
-
+                ' The form is closed already, so it cannot go on to be shown: the program ends here.
+                End
             End If
 
 
@@ -179,7 +180,8 @@ Public Class Form1
 
         End If
 
-        g_DisposeAndFreeGlobals()
+        ' The bird frames are loaded only once the game has started, after the licence check.
+        If KeyCodeChecked Then g_DisposeAndFreeGlobals()
 
     End Sub
 
