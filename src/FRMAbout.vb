@@ -24,6 +24,7 @@ Partial Public Class FrmAbout
     ''' <summary>
     ''' The native call fills these fields in order, so keep the field order as declared.
     ''' </summary>
+    <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential)> _
     Class ProcessInfo
         Public hProcess As IntPtr
         Public hThread As IntPtr
