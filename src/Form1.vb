@@ -83,7 +83,7 @@ Public Class Form1
         g_InitializeGlobals()
 
         ' The box is 4 pixels wide and pushed off the left edge, so it takes key input without
-        ' being seen. Carriage returns typed into it while multiline are replaced by StripEnters
+        ' being seen. Line breaks typed into it while multiline are replaced by StripEnters
         ' before a name is saved.
         Me.TextBox1.Width = 4
         Me.TextBox1.Multiline = True
@@ -446,8 +446,8 @@ Public Class Form1
         End If
 
         For i = 1 To Len(tempstring)
-            ' Only CR (13) becomes a space; any LF characters are left in place.
-            If Asc(Mid$(tempstring, i, 1)) = 13 Then Mid$(tempstring, i, 1) = " "
+            ' CR (13) and LF (10) both become spaces, so the saved name stays on one line.
+            If Asc(Mid$(tempstring, i, 1)) = 13 Or Asc(Mid$(tempstring, i, 1)) = 10 Then Mid$(tempstring, i, 1) = " "
         Next i
         StripEnters = tempstring
 

@@ -50,11 +50,17 @@ Module Behind
         Return CType(PrivateField(game, "m_playfieldManager").GetValue(game), PlayFieldManager)
     End Function
 
-    ''' <summary>A key press on a control, as the keyboard delivers it.</summary>
+    ''' <summary>Raises a control's event as Windows Forms does for the user's key, tap or click.</summary>
+    Sub Raise(ByVal target As Control, ByVal handler As String, ByVal args As EventArgs)
+        GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {args})
+    End Sub
+
     Sub Press(ByVal target As Control, ByVal key As Keys, Optional ByVal up As Boolean = False)
-        Dim handler As String = If(up, "OnKeyUp", "OnKeyDown")
-        GetType(Control).GetMethod(handler, BindingFlags.NonPublic Or BindingFlags.Instance) _
-            .Invoke(target, New Object() {New KeyEventArgs(key)})
+        Raise(target, If(up, "OnKeyUp", "OnKeyDown"), New KeyEventArgs(key))
+    End Sub
+
+    Sub Tap(ByVal target As Control, ByVal x As Integer, ByVal y As Integer)
+        Raise(target, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
     End Sub
 
 End Module

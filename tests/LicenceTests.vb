@@ -10,10 +10,11 @@ Public Class LicenceTests
         Dim valid As Boolean = True
         Dim messagesShown As Integer = 0
         OnUiThread(Sub()
+                       Dim before As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
                        Dim dismiss As New Timer()
                        dismiss.Interval = 200
                        AddHandler dismiss.Tick, Sub()
-                                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                                                    For Each shown As Form In Application.OpenForms.Cast(Of Form)().Except(before).ToList()
                                                         messagesShown += 1
                                                         shown.Close()
                                                     Next
