@@ -114,6 +114,25 @@ Public Class PlayTests
     End Sub
 
     <Fact>
+    Public Sub ATapInTheBottomRightQuarterOfTheScoreScreenStartsTheLastRound()
+        Dim levels As New List(Of PlayFieldManager)
+        OnUiThread(Sub()
+                       Dim game As Form1 = ShownForm1()
+                       Dim finished As PlayFieldManager = PlayfieldOf(game)
+                       finished.CurrentGameState = PlayFieldManager.GameState.levelFinishedSuccessfully
+                       Tap(game, game.Width \ 2 - 1, game.Height - 1)
+                       Tap(game, game.Width - 1, game.Height * 3 \ 4 - 1)
+                       levels.Add(PlayfieldOf(game))
+                       Tap(game, game.Width - 1, game.Height - 1)
+                       levels.Add(PlayfieldOf(game))
+                       game.Close()
+                   End Sub)
+        Assert.IsType(Of Playfield_Level3)(levels(0))
+        Assert.IsType(Of Playfield_Level4)(levels(1))
+        Assert.True(levels(1).LastRound)
+    End Sub
+
+    <Fact>
     Public Sub EachLevelClassBuildsOnItsBackgroundAndHandsOn()
         Dim level As PlayFieldManager = New Playfield_Level2(0)
         Assert.Equal(20, level.No_Of_Clays_To_Fire)
