@@ -1,7 +1,7 @@
 /* Stand-in for coredll.dll, the Windows CE system library that the game calls through Declare
  * statements. The handheld and its OS are not rebuilt here: this holds only the functions the game
  * calls, so that its own code runs under Mono on Linux. Built into libcoredll.so beside the
- * program; the program's app config maps every spelling of the library to it. */
+ * program, where Mono finds it; App.config maps the CoreDll.dll spelling to it. */
 #include <iconv.h>
 #include <spawn.h>
 #include <stdint.h>
