@@ -134,6 +134,9 @@ Public Class BorisTheMenacingBird
         End If
         If y > Me.m_world_I_Inhabit.PlayfieldHeight Then
             BorrisResurrected()
+            ' As above, the locals take up the position that resurrection gave the bird.
+            y = Me.Y
+            x = Me.m_world_I_Inhabit.PlayfieldWidth + 10
 
         End If
         If Not Me.Dead Then
@@ -173,10 +176,11 @@ Public Class BorisTheMenacingBird
         If c_minTimeInvisible = 2 Then
             c_minTimeInvisible = RandomNos(3, 12)
         End If
-        ' The bird is made visible only on the call whose count equals the drawn number. Every
-        ' other call hides it.
+        ' The bird is made visible on the call whose count reaches the drawn number, and the
+        ' count starts again. Every other call hides it.
         If m_timeInVisible = c_minTimeInvisible Then
             Visible = True
+            m_timeInVisible = 0
         Else
             Visible = False
         End If
@@ -195,8 +199,7 @@ Public Class BorisTheMenacingBird
         If Dead Then
             If Me.CurrentFrameIndex < BorisImagesIndexes.flyLeft2 + 1 Then
                 Me.CurrentFrameIndex = BorisImagesIndexes.flyLeft2 + 1
-            End If
-            If Me.CurrentFrameIndex = BorisImagesIndexes.flyLeft2 + 1 Then
+            ElseIf Me.CurrentFrameIndex = BorisImagesIndexes.flyLeft2 + 1 Then
                 Me.CurrentFrameIndex = BorisImagesIndexes.flyLeft2 + 2
             End If
 

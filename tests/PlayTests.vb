@@ -62,6 +62,22 @@ Public Class PlayTests
         Dim y As Integer = boris.Y
         boris.MoveMe()
         Assert.True(boris.Y > y)
+
+        ' Past the bottom edge he comes back alive at the right edge, inside the field.
+        Do While boris.Dead
+            boris.MoveMe()
+        Loop
+        Assert.Equal(level.PlayfieldWidth + 10, boris.X)
+        Assert.True(boris.Y < level.PlayfieldHeight)
+
+        ' He shows again after a number of passes, and again after that many more.
+        Dim returns As Integer = 0
+        For tick As Integer = 1 To 3000
+            Dim wasVisible As Boolean = boris.Visible
+            boris.MoveMe()
+            If boris.Visible And Not wasVisible Then returns += 1
+        Next
+        Assert.True(returns >= 2)
     End Sub
 
     <Fact>
