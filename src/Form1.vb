@@ -410,7 +410,8 @@ Public Class Form1
             Return
         End If
 
-        If ShowHighScores = True Then
+        ' Only name entry takes these keys, not the table shown from the menu.
+        If ShowHighScores = True And EnteringHighScore = True Then
 
             DrawUserName()
 

@@ -86,7 +86,9 @@ Public Class MenuTests
         OnUiThread(Sub()
                        Dim game As Form1 = ShownForm1()
                        game.MenuItem4.PerformClick()
-                       shown = game.ShowHighScores
+                       ' Enter on the table is no name entry: nothing is saved, play goes on.
+                       Press(game.TextBox1, Keys.Enter, up:=True)
+                       shown = game.ShowHighScores AndAlso game.Visible
                        timerWhileShown = game.Timergame.Enabled
                        Tap(game, 10, 10)
                        resumed = Not game.ShowHighScores AndAlso game.Timergame.Enabled
@@ -95,6 +97,7 @@ Public Class MenuTests
         Assert.True(shown)
         Assert.False(timerWhileShown)
         Assert.True(resumed)
+        Assert.Equal("", File.ReadAllText(m_scoresFile))
     End Sub
 
     <Fact>
