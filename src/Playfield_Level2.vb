@@ -32,7 +32,7 @@ Public Class Playfield_Level2
     Public Overrides Function RestartLevel() As PlayFieldManager
         Dim retPlayfield As PlayFieldManager
 
-        retPlayfield = New Playfield_Level2(CInt(Score), "")
+        retPlayfield = New Playfield_Level2(CurrentLevelNo - 1, Score)
         Return (retPlayfield)
     End Function
 

@@ -34,7 +34,7 @@ Public Class Playfield_Level3
     Public Overrides Function RestartLevel() As PlayFieldManager
         Dim retPlayfield As PlayFieldManager
 
-        retPlayfield = New Playfield_Level3(CInt(Score), "")
+        retPlayfield = New Playfield_Level3(CurrentLevelNo - 1, Score)
         Return (retPlayfield)
     End Function
 

@@ -29,7 +29,7 @@ Public Class Playfield_Level4
     End Function
 
     Public Overrides Function RestartLevel() As PlayFieldManager
-        Dim nextLevel As PlayFieldManager = New Playfield_Level4(CInt(Me.Score), "0")
+        Dim nextLevel As PlayFieldManager = New Playfield_Level4(Me.CurrentLevelNo - 1, Me.Score)
         Return nextLevel
     End Function
 

@@ -30,7 +30,7 @@ Public Class Playfield_Level5
     End Function
 
     Public Overrides Function RestartLevel() As PlayFieldManager
-        Dim nextLevel As PlayFieldManager = New Playfield_Level5(CInt(Me.Score), "0")
+        Dim nextLevel As PlayFieldManager = New Playfield_Level5(Me.CurrentLevelNo - 1, Me.Score)
         Return nextLevel
     End Function
 

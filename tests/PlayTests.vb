@@ -158,6 +158,10 @@ Public Class PlayTests
             Dim background As Bitmap = Get_Background(level.CurrentLevelNo)
             Assert.Equal(New Size(240, 320), New Size(level.PlayfieldWidth, level.PlayfieldHeight))
             Assert.Equal(background.GetPixel(239, 319), level.RenderPlayField().GetPixel(239, 319))
+            Dim again As PlayFieldManager = level.RestartLevel()
+            Assert.IsType(level.GetType(), again)
+            Assert.Equal(level.CurrentLevelNo, again.CurrentLevelNo)
+            Assert.Equal(level.Score, again.Score)
             level = level.GetNextLevel()
             Assert.IsType(nextType, level)
         Next
