@@ -46,7 +46,7 @@ Public Class Playfield_Level2
             ''FRACTION OF THE 120000 MILLISECONDS (2 MINUTES) ALREADY TAKEN, CAPPED AT 1
             BonusValue = (System.Math.Abs(GetLastTickCount - GameStartTickCount)) / SCORE_TIME_TO_COMPLETE_BOARD_WITH_BOUNUS
             If BonusValue > 1 Then BonusValue = 1
-            m_Score_CurrentBonus = No_ClaysFired
+            m_Score_CurrentBonus = CInt(SCORE_MAXIMUM_BONUS - (SCORE_MAXIMUM_BONUS - SCORE_MINUMUM_BONUS) * BonusValue)
         End If
     End Sub
 

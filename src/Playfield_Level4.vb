@@ -38,7 +38,7 @@ Public Class Playfield_Level4
             'Work out the current time since the game started & then make the bonus change the longer the game runs for
             Dim percentageResult As Double = Math.Abs(Me.GetLastTickCount - Me.GameStartTickCount) / SCORE_TIME_TO_COMPLETE_BOARD_WITH_BOUNUS
             If percentageResult > 1 Then percentageResult = 1
-            Me.m_Score_CurrentBonus = Me.No_ClaysFired()
+            Me.m_Score_CurrentBonus = CInt(SCORE_MAXIMUM_BONUS - (SCORE_MAXIMUM_BONUS - SCORE_MINUMUM_BONUS) * percentageResult)
         End If
     End Sub
 
