@@ -45,7 +45,7 @@ Public Class ClsUserConfig
         Dim TempStr As String
         Dim Tempvalue As Integer
         Dim tmpScore As String = ""
-        Dim TmpList() As String = Nothing
+        Dim TmpList() As String = {}
         Dim TempLine, tmpstring As String
         Try
 
@@ -123,6 +123,8 @@ Public Class ClsUserConfig
             writer.Write(value)
             writer.Close()
         Catch ex As Exception
+            ' The caller reports the failure: SaveUserSettings returns False.
+            Throw
         End Try
         writer = Nothing
     End Sub
