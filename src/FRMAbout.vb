@@ -13,6 +13,7 @@ Partial Public Class FrmAbout
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
         ' The full assembly name includes the version, culture and public key token, not only the
         ' title.
         LabelNameVersion.Text = System.Reflection.Assembly.GetExecutingAssembly.FullName

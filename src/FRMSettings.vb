@@ -58,6 +58,7 @@ Partial Public Class FrmSettings
     End Sub
 
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
+        MyBase.OnLoad(e)
         SetupForm()
     End Sub
     ''' <summary>
