@@ -469,8 +469,8 @@ Public MustInherit Class PlayFieldManager
         For i As Integer = 1 To Me.m_ColClays.Count
             'Loop throug this collection of clays, check for a collision with the gunshot
             Dim clay As ClsClayPigeon = GetClayPigeonDrawingObjectFromList(CStr(Me.m_ColClays.Item(i)))
-            If clay.Dead = False Or clay.OutofBounds = True Then
-                ' Dead is overwritten with the result of the collision test.
+            If clay.Dead = False And clay.OutofBounds = False Then
+                ' Only a live clay still on the field is tested; a hit marks it dead.
                 Dim result As Boolean = Gunshot1.DetectCollision(clay, tempRectangle)
                 clay.Dead = result
             End If
