@@ -87,8 +87,8 @@ Public Class ClssGun
 
         ' The division gives a Double, and assigning it to an Integer rounds to the nearest
         ' value with halves to even. For example, a width of 45 gives 22.5, which becomes 22.
-        m_destinationRectangle.Y = (MyBase.Y - (Gunbitmap.Width / 2))
-        m_destinationRectangle.X = (MyBase.X - (Gunbitmap.Height / 2))
+        m_destinationRectangle.Y = (MyBase.Y - (Gunbitmap.Height / 2))
+        m_destinationRectangle.X = (MyBase.X - (Gunbitmap.Width / 2))
 
     End Sub
 
