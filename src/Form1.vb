@@ -71,6 +71,7 @@ Public Class Form1
         targRect.Width = Me.Width
 
         m_myFormsGraphics.DrawImage(t_splashPic, targRect, srcRect, GraphicsUnit.Pixel)
+        t_splashPic.Dispose()
         Me.Visible = True
 
     End Function

@@ -89,6 +89,11 @@ Module GlobalFunctions
         m_FlyingBird_Bitmap2.Dispose()
         m_FlyingBird_Bitmap2 = Nothing
 
+        m_FlyingBird_Bitmap3.Dispose()
+        m_FlyingBird_Bitmap3 = Nothing
+
+        m_FlyingBird_Bitmap4.Dispose()
+        m_FlyingBird_Bitmap4 = Nothing
 
         m_colFlyingBirdBitmaps = Nothing
 
