@@ -64,7 +64,7 @@ Public Class PlayTests
         Assert.True(boris.Y > y)
 
         ' Past the bottom edge he comes back alive at the right edge, inside the field.
-        Do While boris.Dead
+        Do While boris.Dead AndAlso boris.Y < 2 * level.PlayfieldHeight
             boris.MoveMe()
         Loop
         Assert.Equal(level.PlayfieldWidth + 10, boris.X)
