@@ -127,7 +127,7 @@ Public Class Playfield_Level2
 
         pt.X = 0
         pt.Y = 150
-        Trap1 = New ClsTrap(pt, SCORE_MAXIMUM_BONUS, 26, 15, True, Me, True)
+        Trap1 = New ClsTrap(pt, 4000, 26, 15, True, Me, True)
         Trap1.TrapEnabled = True
 
         pt.X = 250

@@ -136,7 +136,7 @@ Public Class Playfield_Level3
 
         pt.X = 0
         pt.Y = 145
-        Trap1 = New ClsTrap(pt, SCORE_MAXIMUM_BONUS, 10, 15, True, Me, True)
+        Trap1 = New ClsTrap(pt, 4000, 10, 15, True, Me, True)
         Trap1.TrapEnabled = True
 
         pt.X = 215

@@ -91,7 +91,7 @@ Public Class Playfield_Level4
         'Create the Drawabletrap object for the Bird
         trapPoint.X = 0
         trapPoint.Y = 150
-        Me.Trap1 = New ClsTrap(trapPoint, SCORE_MAXIMUM_BONUS, 12, 13, True, Me, True)
+        Me.Trap1 = New ClsTrap(trapPoint, 4000, 12, 13, True, Me, True)
         Me.Trap1.TrapEnabled = True
         trapPoint.X = 205
         trapPoint.Y = 166

@@ -95,7 +95,7 @@ Public Class Playfield_Level5
         trapPoint = New Point
         trapPoint.X = 0
         trapPoint.Y = 140
-        Me.Trap1 = New ClsTrap(trapPoint, SCORE_MAXIMUM_BONUS, 12, 17, True, Me, True)
+        Me.Trap1 = New ClsTrap(trapPoint, 4000, 12, 17, True, Me, True)
         Me.Trap1.TrapEnabled = True
         trapPoint.X = 205
         trapPoint.Y = 166
