@@ -31,8 +31,7 @@ Public Class ClssGun
 
     Dim Sounds As New ClsSound
     ''' <summary>
-    ''' Frame numbers in the one-based gun picture collection. FireGun and DrawMe use these
-    ''' numbers directly.
+    ''' Frame numbers in the one-based gun picture collection.
     ''' </summary>
     Private Enum GunImagesIndexes As Integer
         DoubleBarrel = 1
@@ -74,7 +73,7 @@ Public Class ClssGun
         GunimagesCol = GlobalFunctions.g_GunPictureCollection()
         m_world_I_Inhabit = world_I_Inhabit
         Initialize_DrawableMultiPlayfiedBitmapObject(startx, starty, GunimagesCol, True)
-        Me.CurrentFrameIndex = 1
+        Me.CurrentFrameIndex = GunImagesIndexes.DoubleBarrel
         Gunbitmap = CType(GunimagesCol.Item(1), Bitmap) 'initialize to default
         m_GunMagazine = NoofShots
         Me.NoOfshotsLeft = NoofShots
@@ -134,7 +133,7 @@ Public Class ClssGun
             gfxDestination.DrawLine(pen, Convert.ToInt64(GunSight.X + (GunSight.Width / 2)), GunSight.Y - 5, Convert.ToInt64(GunSight.X + (GunSight.Width / 2)), (GunSight.Y + GunSight.Height) + 5)
         End If
         pen.Dispose()
-        If Me.CurrentFrameIndex = 5 Then Me.CurrentFrameIndex = 1 'fire only one gun at a time so reset to 1.
+        If Me.CurrentFrameIndex = GunImagesIndexes.Fire Then Me.CurrentFrameIndex = GunImagesIndexes.DoubleBarrel 'fire only one gun at a time so reset to 1.
 
     End Sub
 
@@ -181,16 +180,16 @@ Public Class ClssGun
             ' back to 1. The gun refills only on the last step, and the break sound plays on
             ' opening and on closing.
             Select Case CurrentFrameIndex
-                Case 1
-                    CurrentFrameIndex = 2
+                Case GunImagesIndexes.DoubleBarrel
+                    CurrentFrameIndex = GunImagesIndexes.Reload1
                     Sounds.Play("breakGun.wav")
-                Case 2
-                    CurrentFrameIndex = 3
-                Case 3
-                    CurrentFrameIndex = 4
-                Case 4
+                Case GunImagesIndexes.Reload1
+                    CurrentFrameIndex = GunImagesIndexes.reload2
+                Case GunImagesIndexes.reload2
+                    CurrentFrameIndex = GunImagesIndexes.reload3
+                Case GunImagesIndexes.reload3
                     Sounds.Play("breakGun.wav")
-                    CurrentFrameIndex = 1
+                    CurrentFrameIndex = GunImagesIndexes.DoubleBarrel
                     Me.NoOfshotsLeft = m_GunMagazine
             End Select
         End If
