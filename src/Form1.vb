@@ -358,8 +358,8 @@ Public Class Form1
 
 
             Select Case e.KeyValue
-                ' Enter (13), Space (32) and key value 134 all count as fire presses.
-                Case 13, 134, 32
+                ' Enter, Space and F23 (key value 134) all count as fire presses.
+                Case Keys.Enter, Keys.F23, Keys.Space
 
                     m_KeyDownCount += 1
 
@@ -418,7 +418,7 @@ Public Class Form1
 
 
             ' Enter completes name entry: the score is saved and the application exits.
-            If e.KeyValue = 13 Then
+            If e.KeyValue = Keys.Enter Then
                 Me.TextBox1.Text = StripEnters(TextBox1.Text)
                 InsertHighScore(TextBox1.Text, Runningtotal)
 
