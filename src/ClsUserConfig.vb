@@ -44,7 +44,6 @@ Public Class ClsUserConfig
         Dim gz As Integer
         Dim TempStr As String
         Dim Tempvalue As Integer
-        Dim tmpScore As String = ""
         Dim TmpList() As String = {}
         Dim TempLine, tmpstring As String
         Try
@@ -54,14 +53,14 @@ Public Class ClsUserConfig
 
 
             If tmpstring <> "" Then
-                TmpList = tmpstring.Split(CType(",", Char))
+                TmpList = tmpstring.Split(","c)
 
             End If
             For gz = 0 To TmpList.Length - 1
                 TempLine = CType(TmpList.GetValue(gz), String)
                 ' Each entry is matched by its first three letters only, so no two keys may
                 ' share a prefix. Entries with other prefixes are ignored.
-                TempStr = CType(Mid(TempLine, 1, 3), String)
+                TempStr = Mid(TempLine, 1, 3)
 
                 Select Case TempStr
                     Case "Cur"
@@ -71,8 +70,7 @@ Public Class ClsUserConfig
                         Tempvalue = Convert.ToInt32(Mid(TempLine, Len("CursorSetting=") + 1))
                         GlobalFunctions.ScrollMouseValues = Tempvalue
                     Case "Ent"
-                        tmpScore = Convert.ToString(Mid(TempLine, Len("EnterSetting=") + 1))
-                        Tempvalue = Convert.ToInt32(tmpScore)
+                        Tempvalue = Convert.ToInt32(Mid(TempLine, Len("EnterSetting=") + 1))
                         GlobalFunctions.EnterClicks = Tempvalue
                     Case "Sho"
                         Tempvalue = Convert.ToInt32(Mid(TempLine, Len("ShowGunsight=") + 1))

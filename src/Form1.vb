@@ -78,7 +78,7 @@ Public Class Form1
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' Must come before DoSplashScreen, which builds its resource name from this value.
-        AssemblyNanme = System.Reflection.Assembly.GetExecutingAssembly.GetName.Name.ToString
+        AssemblyNanme = System.Reflection.Assembly.GetExecutingAssembly.GetName.Name
         DoSplashScreen()
 
         g_InitializeGlobals()

@@ -10,7 +10,7 @@ Public Class Gunshot
     Public Property IndexInDrawableObjectsColl() As String
         Get
 
-            IndexInDrawableObjectsColl = CType(m_IndexInDrawableObjectsColl, String)
+            IndexInDrawableObjectsColl = m_IndexInDrawableObjectsColl
         End Get
 
         Set(ByVal Value As String)

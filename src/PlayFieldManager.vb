@@ -279,10 +279,10 @@ Public MustInherit Class PlayFieldManager
         If m_LastImageRendered Is Nothing Then
             ' One bitmap is created as a copy of the background and redrawn every frame. The
             ' same instance is always returned, so callers must not dispose it.
-            m_LastImageRendered = New Bitmap(CType(m_BackgroundImage, Image))
+            m_LastImageRendered = New Bitmap(m_BackgroundImage)
         End If
         'Update the Gfx holder object with the new bitmap
-        gfxPlayField = Graphics.FromImage(CType(m_LastImageRendered, Image))
+        gfxPlayField = Graphics.FromImage(m_LastImageRendered)
         'If the gamestate is complete then draw the scores etc. into the m_BitmapOfPlayfield.
         If CurrentGameState = GameState.levelFinishedSuccessfully Then
             ' In the finished state only the score screen is drawn, and drawable objects are
@@ -340,7 +340,7 @@ Public MustInherit Class PlayFieldManager
         Dim textdisplay As String
 
         ' Score begins with the per-level summary lines that GetNextLevel appended.
-        textdisplay = Me.Score & "Level " & Me.CurrentLevelNo.ToString & " ::- " & CStr(Me.No_Of_Hits()) & " Direct Hits " & Convert.ToString(No_Of_Clays_To_Fire - Me.No_Of_Hits()) & " Misses Out of " & CStr(Me.No_Of_Clays_To_Fire)
+        textdisplay = Me.Score & "Level " & Me.CurrentLevelNo.ToString & " ::- " & Me.No_Of_Hits & " Direct Hits " & (No_Of_Clays_To_Fire - Me.No_Of_Hits) & " Misses Out of " & Me.No_Of_Clays_To_Fire
         textdisplay &= vbLf & "Total Clay Hits  " & Runningtotal.ToString
         If Me.LastRound Then
             textdisplay &= vbLf & "Congratulations" & vbLf & "you have completed Clay Pigeon Shoot" & vbLf & "Click on Ok button To Restart" & vbLf
@@ -369,7 +369,7 @@ Public MustInherit Class PlayFieldManager
     Public Function addObjectToDrawList(ByVal drawableObject As DrawablePlayfieldObject) As String
 
         ' The counter keeps keys unique, because Collection.Add throws on a duplicate key.
-        Dim KeyID As String = "Key-" & CStr(Me.m_nextUniqueKeyID)
+        Dim KeyID As String = "Key-" & Me.m_nextUniqueKeyID
         Me.m_nextUniqueKeyID += 1
         m_ListOfDrawableObjects.Add(drawableObject, KeyID)
         Return KeyID

@@ -20,7 +20,7 @@ Public Class Playfield_Level2
 
         ' Misses are counted as clays to fire minus hits. With 20 to fire and 17 hits, the line
         ' ends "3 Misses Out of 20".
-        strtemp = "Level " & CurrentLevelNo.ToString() & "  ::- " & No_Of_Hits & " Direct Hits " & Convert.ToString(No_Of_Clays_To_Fire - No_Of_Hits) & " Misses Out of " & No_Of_Clays_To_Fire & vbLf
+        strtemp = "Level " & CurrentLevelNo.ToString() & "  ::- " & No_Of_Hits & " Direct Hits " & (No_Of_Clays_To_Fire - No_Of_Hits) & " Misses Out of " & No_Of_Clays_To_Fire & vbLf
 
         SetScore(Score & strtemp)
         ' CurrentLevelNo is passed as the last level number, so the next board becomes this number

@@ -20,7 +20,7 @@ Public Class Playfield_Level3
 
         ' Misses are clays to fire minus hits, so 20 to fire with 14 hits gives "14 Direct Hits 6
         ' Misses Out of 20".
-        strtemp = "Level " & CurrentLevelNo.ToString() & "  ::- " & No_Of_Hits & " Direct Hits " & Convert.ToString(No_Of_Clays_To_Fire - No_Of_Hits) & " Misses Out of " & No_Of_Clays_To_Fire & vbLf
+        strtemp = "Level " & CurrentLevelNo.ToString() & "  ::- " & No_Of_Hits & " Direct Hits " & (No_Of_Clays_To_Fire - No_Of_Hits) & " Misses Out of " & No_Of_Clays_To_Fire & vbLf
 
         ' The new line is appended to the existing text, so the summary keeps one line for every
         ' level played.

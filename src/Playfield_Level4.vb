@@ -20,7 +20,7 @@ Public Class Playfield_Level4
 
     Public Overrides Function GetNextLevel() As PlayFieldManager
         'Need to LeveLNumber to work out what level to create :-P
-        Dim tempString As String = "Level " & Me.CurrentLevelNo.ToString & "  ::- " & CStr(Me.No_Of_Hits()) & " Direct Hits " & Convert.ToString(No_Of_Clays_To_Fire - Me.No_Of_Hits()) & " Misses Out of " & CStr(Me.No_Of_Clays_To_Fire) & vbLf
+        Dim tempString As String = "Level " & Me.CurrentLevelNo.ToString & "  ::- " & Me.No_Of_Hits & " Direct Hits " & (No_Of_Clays_To_Fire - Me.No_Of_Hits) & " Misses Out of " & Me.No_Of_Clays_To_Fire & vbLf
         Me.SetScore(Me.Score & tempString)
         ' Level5 adds one to the number passed in, so the next level number is this one plus
         ' one.

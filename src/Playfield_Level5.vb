@@ -21,7 +21,7 @@ Public Class Playfield_Level5
 
     Public Overrides Function GetNextLevel() As PlayFieldManager
         'Need to LeveLNumber to work out what level to create :-P
-        Dim tempString As String = "Level " & Me.CurrentLevelNo.ToString & "  ::- " & CStr(Me.No_Of_Hits()) & " Direct Hits " & Convert.ToString(No_Of_Clays_To_Fire - Me.No_Of_Hits()) & " Misses Out of " & CStr(Me.No_Of_Clays_To_Fire) & vbLf
+        Dim tempString As String = "Level " & Me.CurrentLevelNo.ToString & "  ::- " & Me.No_Of_Hits & " Direct Hits " & (No_Of_Clays_To_Fire - Me.No_Of_Hits) & " Misses Out of " & Me.No_Of_Clays_To_Fire & vbLf
         Me.SetScore(Me.Score & tempString)
         ' Passing the current number makes the new Playfield_Level5 one level higher, so this
         ' class repeats for every later level.
