@@ -60,10 +60,7 @@ Public Class ClsHighScore
         End Get
     End Property
     Public Function SaveHighScores()
-        Dim BufferString As String
-
-        BufferString = ConvertArrayToString(",")
-        Call WriteTextFile(BufferString)
+        Call WriteTextFile(ConvertArrayToString(","))
     End Function
     Private Function GetHighScoresFromFile() As String
         Dim BufferString As String
@@ -106,9 +103,7 @@ Public Class ClsHighScore
         Return BufferString
     End Function
     Public Function GetHighScores() As String
-        Dim BufferString As String
-        BufferString = ConvertArrayToString(vbLf)
-        Return BufferString
+        Return ConvertArrayToString(vbLf)
     End Function
     Private Function ConvertArrayToString(ByVal Seperator As Object) As String
         Dim KeyArrayIndexCounter As Integer

@@ -31,9 +31,7 @@ Public Class ClsTrap
     ''' </summary>
     Public Function RandomAngle() As Integer
         Dim minimumangle As Integer = 3
-        Dim Genrator As Random = m_world_I_Inhabit.RandomGenerator
-        Dim angle As Integer = Genrator.Next(minimumangle, P_Max_Firing_Angle)
-        Return angle
+        Return m_world_I_Inhabit.RandomGenerator.Next(minimumangle, P_Max_Firing_Angle)
     End Function
     Public Sub TrapTick(ByVal tickcount As Integer)
         If P_Enabled Then

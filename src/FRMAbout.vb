@@ -54,12 +54,6 @@ Partial Public Class FrmAbout
         Dim success As Boolean
         Dim iReturn As Integer
         Dim bArray() As Byte
-        Dim iLength As Integer
-        iLength = -1
-        Dim iBArraySize As Integer
-
-        iBArraySize = 0
-
         ' pi is ByVal, so a new instance made here is never seen by the caller.
         If pi Is Nothing Then pi = New ProcessInfo
 
@@ -85,8 +79,7 @@ Partial Public Class FrmAbout
     Public Sub Help()
         Dim file_name As String = "iexplore.exe"
         Dim p As New ProcessInfo
-        Dim bSuccess As Boolean
-        bSuccess = CreateProcess(file_name, GlobalFunctions.Path & "\Clay_Pigeon_Help.htm", p)
+        CreateProcess(file_name, GlobalFunctions.Path & "\Clay_Pigeon_Help.htm", p)
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click

@@ -21,9 +21,7 @@ Partial Public Class FrmSettings
     ''' from the current one. The designer gives the range 0 to 100.
     ''' </summary>
     Private Sub TrackBarCursorSpeed_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrackBarCursorSpeed.ValueChanged
-        Dim value As Integer
-        value = TrackBarCursorSpeed.Value
-        RaiseEvent CursorSpeedChange(value)
+        RaiseEvent CursorSpeedChange(TrackBarCursorSpeed.Value)
         LabelCursorSpeed.Text = "Gun cursor Speed :-" & TrackBarCursorSpeed.Value.ToString
     End Sub
 

@@ -301,26 +301,20 @@ Public Class Form1
 
             Else
 
-                Dim highscorestring As String
-                highscorestring = highscore.GetHighScores
-
                 m_myFormsGraphics.DrawImage(g_m_ScoreBackground, targRect, srcRect, GraphicsUnit.Pixel)
 
                 ' The text starts one eighth in from the top-left; on a 240x320 form that is (30,
                 ' 40).
-                m_myFormsGraphics.DrawString(highscorestring, g_smallTextFont _
+                m_myFormsGraphics.DrawString(highscore.GetHighScores, g_smallTextFont _
                  , g_yellowBrush, Me.Width / 8, Me.Height / 8)
 
             End If
         Else
 
 
-            Dim highscorestring As String
-            highscorestring = highscore.GetHighScores
-
             m_myFormsGraphics.DrawImage(g_m_ScoreBackground, targRect, srcRect, GraphicsUnit.Pixel)
 
-            m_myFormsGraphics.DrawString(highscorestring, g_smallTextFont _
+            m_myFormsGraphics.DrawString(highscore.GetHighScores, g_smallTextFont _
             , g_yellowBrush, Me.Width / 8, Me.Height / 8)
 
             Me.Timergame.Enabled = False

@@ -315,8 +315,7 @@ Module GlobalFunctions
 
             ' GDI+ keeps the file open while the bitmap lives. A missing or unreadable file is
             ' swallowed and Nothing is returned.
-            Dim tempkeep As New Bitmap(MyInstance_Path & strImage)
-            myReturnBitmap = tempkeep
+            myReturnBitmap = New Bitmap(MyInstance_Path & strImage)
 
         Catch ex As Exception
 

@@ -222,7 +222,6 @@ Public MustInherit Class PlayFieldManager
         ' Setting the same state again does nothing, so the event and the running total update
         ' happen once per change.
         If m_GameState = newGameState Then Exit Sub
-        Dim oldGameState As GameState = m_GameState
         m_GameState = newGameState
         If m_GameState = GameState.levelFinishedSuccessfully Then
             ' The event is raised before Runningtotal is updated below, so handlers see the
@@ -331,8 +330,7 @@ Public MustInherit Class PlayFieldManager
         AddTemporaryTextToDrawList(3, 8, textupdate, 200)
     End Sub
     Private Function DrawScoresSoFar(ByVal gfxDestination As Graphics)
-        Dim myGraphics As Graphics = gfxDestination
-        myGraphics.DrawImage(g_m_ScoreBackground, 0, 0)
+        gfxDestination.DrawImage(g_m_ScoreBackground, 0, 0)
         ' The score background is drawn before this check, so it is drawn even when the text
         ' is skipped.
         If m_GameState <> PlayFieldManager.GameState.levelFinishedSuccessfully Then Exit Function
@@ -348,7 +346,7 @@ Public MustInherit Class PlayFieldManager
             textdisplay &= vbLf & vbLf & CurrentKeyCode
         End If
         ' The text starts one eighth of the way across and down the playfield.
-        myGraphics.DrawString(textdisplay, g_smallTextFont, g_yellowBrush, CSng(PlayfieldWidth / 8), CSng(PlayfieldHeight / 8))
+        gfxDestination.DrawString(textdisplay, g_smallTextFont, g_yellowBrush, CSng(PlayfieldWidth / 8), CSng(PlayfieldHeight / 8))
 
     End Function
 
@@ -471,8 +469,7 @@ Public MustInherit Class PlayFieldManager
             Dim clay As ClsClayPigeon = GetClayPigeonDrawingObjectFromList(CStr(Me.m_ColClays.Item(i)))
             If clay.Dead = False And clay.OutofBounds = False Then
                 ' Only a live clay still on the field is tested; a hit marks it dead.
-                Dim result As Boolean = Gunshot1.DetectCollision(clay, tempRectangle)
-                clay.Dead = result
+                clay.Dead = Gunshot1.DetectCollision(clay, tempRectangle)
             End If
         Next
 

@@ -16,7 +16,6 @@ Public Class Playfield_Level2
     Public Overrides Function GetNextLevel() As PlayFieldManager
 
         Dim strtemp As String
-        Dim retPlayfield As PlayFieldManager
 
         ' Misses are counted as clays to fire minus hits. With 20 to fire and 17 hits, the line
         ' ends "3 Misses Out of 20".
@@ -25,15 +24,11 @@ Public Class Playfield_Level2
         SetScore(Score & strtemp)
         ' CurrentLevelNo is passed as the last level number, so the next board becomes this number
         ' plus one.
-        retPlayfield = New Playfield_Level3(CurrentLevelNo, Score)
-        Return (retPlayfield)
+        Return New Playfield_Level3(CurrentLevelNo, Score)
     End Function
 
     Public Overrides Function RestartLevel() As PlayFieldManager
-        Dim retPlayfield As PlayFieldManager
-
-        retPlayfield = New Playfield_Level2(CurrentLevelNo - 1, Score)
-        Return (retPlayfield)
+        Return New Playfield_Level2(CurrentLevelNo - 1, Score)
     End Function
 
     ''THIS BEHAVES DIFFERENTLY FOR EACH LEVEL, HANCE THE REASON

@@ -16,7 +16,6 @@ Public Class Playfield_Level3
     Public Overrides Function GetNextLevel() As PlayFieldManager
 
         Dim strtemp As String
-        Dim retPlayfield As PlayFieldManager
 
         ' Misses are clays to fire minus hits, so 20 to fire with 14 hits gives "14 Direct Hits 6
         ' Misses Out of 20".
@@ -27,15 +26,11 @@ Public Class Playfield_Level3
         SetScore(Score & strtemp)
         ' The constructor adds one to the number it is given, so passing this level's number
         ' yields level 4.
-        retPlayfield = New Playfield_Level4(CurrentLevelNo, Score)
-        Return (retPlayfield)
+        Return New Playfield_Level4(CurrentLevelNo, Score)
     End Function
 
     Public Overrides Function RestartLevel() As PlayFieldManager
-        Dim retPlayfield As PlayFieldManager
-
-        retPlayfield = New Playfield_Level3(CurrentLevelNo - 1, Score)
-        Return (retPlayfield)
+        Return New Playfield_Level3(CurrentLevelNo - 1, Score)
     End Function
 
     ''THIS BEHAVES DIFFERENTLY FOR EACH LEVEL, HANCE THE REASON

@@ -24,13 +24,11 @@ Public Class Playfield_Level4
         Me.SetScore(Me.Score & tempString)
         ' Level5 adds one to the number passed in, so the next level number is this one plus
         ' one.
-        Dim nextLevel As PlayFieldManager = New Playfield_Level5(Me.CurrentLevelNo, Me.Score)
-        Return nextLevel
+        Return New Playfield_Level5(Me.CurrentLevelNo, Me.Score)
     End Function
 
     Public Overrides Function RestartLevel() As PlayFieldManager
-        Dim nextLevel As PlayFieldManager = New Playfield_Level4(Me.CurrentLevelNo - 1, Me.Score)
-        Return nextLevel
+        Return New Playfield_Level4(Me.CurrentLevelNo - 1, Me.Score)
     End Function
 
     Protected Overrides Sub UpdateBonusScoreValue()

@@ -25,13 +25,11 @@ Public Class Playfield_Level5
         Me.SetScore(Me.Score & tempString)
         ' Passing the current number makes the new Playfield_Level5 one level higher, so this
         ' class repeats for every later level.
-        Dim nextLevel As PlayFieldManager = New Playfield_Level5(Me.CurrentLevelNo, Me.Score)
-        Return nextLevel
+        Return New Playfield_Level5(Me.CurrentLevelNo, Me.Score)
     End Function
 
     Public Overrides Function RestartLevel() As PlayFieldManager
-        Dim nextLevel As PlayFieldManager = New Playfield_Level5(Me.CurrentLevelNo - 1, Me.Score)
-        Return nextLevel
+        Return New Playfield_Level5(Me.CurrentLevelNo - 1, Me.Score)
     End Function
 
     Protected Overrides Sub UpdateBonusScoreValue()

@@ -47,9 +47,7 @@ Public Class Wind
         End If
     End Sub
     Private Function SetRandomWindspeed() As Integer
-        Dim Randomnumgen As Random = m_world_I_Inhabit.RandomGenerator
         ' Random.Next excludes its upper bound, so -10 and 10 give speeds from -10 to 9.
-        Dim result As Integer = Randomnumgen.Next(m_minwind, m_maxwind)
-        Return result
+        Return m_world_I_Inhabit.RandomGenerator.Next(m_minwind, m_maxwind)
     End Function
 End Class
