@@ -78,8 +78,8 @@ Public Class Playfield_Level4
     Protected Overrides Sub InitializeGamePlayersCharacter()
         MyBase.mygun = New ClssGun(155, 250, Me, 2)
         Me.addObjectToDrawList(MyBase.mygun)
-        Me.No_ClaysFired() = 0
-        Me.No_Of_Hits() = 0
+        Me.No_ClaysFired = 0
+        Me.No_Of_Hits = 0
     End Sub
 
     Private Sub InitializeComputerControledCharacters()
