@@ -15,14 +15,14 @@ Public Class DrawablePlayFieldText
     Private m_TextToDraw As String
     Dim m_world_I_Inhabit As PlayFieldManager
 
-    Dim m_TestVisible As Boolean
+    Dim m_TextVisible As Boolean
 
     Public Property Visible() As Boolean
         Get
-            Return m_TestVisible
+            Return m_TextVisible
         End Get
         Set(ByVal Visible As Boolean)
-            m_TestVisible = Visible
+            m_TextVisible = Visible
 
         End Set
     End Property
@@ -40,7 +40,7 @@ Public Class DrawablePlayFieldText
 
         m_TextToDraw = TextToDraw
         m_world_I_Inhabit = world_I_Inhabit
-        m_TestVisible = True
+        m_TextVisible = True
 
     End Sub
 
@@ -57,7 +57,7 @@ Public Class DrawablePlayFieldText
     Public Sub ShowText(ByVal textToShow As String)
         m_TextToDraw = textToShow
         m_isTextDisplayTimeBased = False
-        m_TestVisible = True
+        m_TextVisible = True
 
     End Sub
 
@@ -74,7 +74,7 @@ Public Class DrawablePlayFieldText
         m_isTextDisplayTimeBased = True
         m_TimeTextWasPutUpForDisplay = Me.m_world_I_Inhabit.GetLastTickCount
         m_DurrationToDisplayText = durationToDisplayText
-        m_TestVisible = True
+        m_TextVisible = True
 
     End Sub
 
@@ -82,7 +82,7 @@ Public Class DrawablePlayFieldText
 
     Public Overrides Sub DrawMe(ByVal gfxDestination As System.Drawing.Graphics)
 
-        If m_TestVisible = False Then
+        If m_TextVisible = False Then
             Exit Sub
 
         End If

@@ -38,8 +38,8 @@ Public Class Wind
         Dim CurrentLastTickCount As Integer = m_world_I_Inhabit.GetLastTickCount()
         ' The timer starts at 0, so the first call changes the wind at once unless TickCount is
         ' still below the duration.
-        Dim Millisecondsosincelastchanged As Integer = Math.Abs(CurrentLastTickCount - tickswhenWinspeedChanged)
-        If Millisecondsosincelastchanged >= M_Time_ToChange_Windspeed Then
+        Dim MillisecondsSinceLastChanged As Integer = Math.Abs(CurrentLastTickCount - tickswhenWinspeedChanged)
+        If MillisecondsSinceLastChanged >= M_Time_ToChange_Windspeed Then
             tickswhenWinspeedChanged = CurrentLastTickCount
             'Display a new random speed
             Me.WindSpeed = SetRandomWindspeed()
